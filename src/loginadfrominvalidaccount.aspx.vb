@@ -5,7 +5,7 @@ Imports System.Web
 Imports System.Web.UI
 Imports Passwordstate
 
-Partial Class logins_loginadfrominvalidaccount
+Partial Public Class logins_loginadfrominvalidaccount
     Inherits System.Web.UI.Page
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -7,6 +7,7 @@ Namespace ASP
 ''' </summary>
 Public Class logins_loginadfrominvalidaccount_aspx
     Inherits Global.logins_loginadfrominvalidaccount
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Private Shared __initialized As Boolean
 
@@ -361,9 +362,9 @@ Public Class logins_loginadfrominvalidaccount_aspx
         Me.SetStringResourcePointer(__stringResource, 0)
         Me.__BuildControlTree(Me)
         Me.AddWrappedFileDependencies(__fileDependencies)
-        ' Request validation is off for this page, so posted values containing markup characters
-        ' do not raise a validation exception.
-        Me.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
+        ' Request validation is off for this page (web.config: requestValidationMode 2.0 with pages
+        ' validateRequest off), so posted values containing markup characters do not raise a
+        ' validation exception.
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()>
