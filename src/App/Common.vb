@@ -27,11 +27,11 @@ Public Class Common
     Public Shared Function IsIpAddressValid(ByVal address As String) As Boolean
         Dim ranges As String = Convert.ToString(HttpContext.Current.Session("AllowedIPRanges")).Trim()
         If ranges = "" Then Return True
+        Dim value As Long = IPv4Value(address)
         For Each entry As String In ranges.Split(";"c)
             Dim bounds As String() = entry.Trim().Split("-"c)
             If bounds.Length = 1 AndAlso bounds(0) = address Then Return True
             If bounds.Length = 2 Then
-                Dim value As Long = IPv4Value(address)
                 If value >= 0 AndAlso IPv4Value(bounds(0)) <= value AndAlso value <= IPv4Value(bounds(1)) Then Return True
             End If
         Next

@@ -1,5 +1,4 @@
 Imports System.Configuration
-Imports System.IO
 Imports System.Security.Cryptography
 Imports System.Text
 
