@@ -22,8 +22,8 @@ Partial Public Class logins_loginadfrominvalidaccount
                 Response.Redirect("/")
             End If
 
-            ' Lockout applies only when the failure count equals the configured attempt limit.
-            If Session("LoginFailureCount") = Session("BruteForceAttempts") Then
+            ' Lockout applies once the failure count reaches the configured attempt limit.
+            If Session("LoginFailureCount") >= Session("BruteForceAttempts") Then
                 HttpContext.Current.Response.Redirect("/error/bruteforcelockout.aspx", True)
             End If
 
@@ -168,7 +168,7 @@ Partial Public Class logins_loginadfrominvalidaccount
                 ' Checked again after the failed-attempt alert, not only on first load. Redirect
                 ' with True ends the response, so the status text below is not shown when the
                 ' lockout applies.
-                If Session("LoginFailureCount") = Session("BruteForceAttempts") Then
+                If Session("LoginFailureCount") >= Session("BruteForceAttempts") Then
                     HttpContext.Current.Response.Redirect("/error/bruteforcelockout.aspx", True)
                 End If
 

@@ -49,8 +49,12 @@ Public Class PageTests
         Dim page As Browser = SignIn("corp\carol", "wrong")
         Assert.Matches("<span id=""StatusLabel"" style=""[^""]*color:Red;[^""]*"">Login failed - please check user name or password</span>", page.Html)
         Assert.Equal(1L, Site.Sql("SELECT COUNT(*) FROM Auditing WHERE UserID = 'corp\carol' AND Activity = 'Failed Login'"))
-        page.PostBack("LogonButton2", "corp\carol", "wrong").PostBack("LogonButton2", "corp\carol", "wrong")
-        Assert.Equal("/error/bruteforcelockout.aspx", page.Location)
+        Dim form As String = page.PostBack("LogonButton2", "corp\carol", "wrong").Html
+        Assert.Equal("/error/bruteforcelockout.aspx", page.PostBack("LogonButton2", "corp\carol", "wrong").Location)
+        ' Past the limit, the form posted once more and a fresh load lock out as well.
+        page.Html = form
+        Assert.Equal("/error/bruteforcelockout.aspx", page.PostBack("LogonButton2", "corp\carol", "wrong").Location)
+        Assert.Equal("/error/bruteforcelockout.aspx", page.Open().Location)
     End Sub
 
     <Fact>
