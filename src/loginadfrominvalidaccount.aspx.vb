@@ -59,7 +59,7 @@ Partial Public Class logins_loginadfrominvalidaccount
         Dim strADDomain As String = "", strADDomainNetBIOS As String = "", strADPath As String = ""
         Dim strLDAPPath As String = ""
         Dim strADUsername As String = "", strADInternalServers As String = ""
-        Dim objDE As DirectoryEntry, objNativeObject As Object, objSearcher As DirectorySearcher, objSearchResult As SearchResult
+        Dim objDE As DirectoryEntry, objNativeObject As Object, objSearcher As DirectorySearcher = Nothing, objSearchResult As SearchResult
         Dim strName As String
         Dim strNameNoDomain As String
         Dim blnAuthenticated As Boolean
@@ -88,30 +88,33 @@ Partial Public Class logins_loginadfrominvalidaccount
         strADInternalServers = ""
 
         Dim cn As OleDbConnection
-        Dim cmd As OleDbCommand
-        Dim objDomainDataReader As OleDbDataReader
+        Dim cmd As OleDbCommand = Nothing
+        Dim objDomainDataReader As OleDbDataReader = Nothing
         Dim strSQL As String
 
-        ' Each call opens its own connection, and it is disposed once the reader finishes.
+        ' Each call opens its own connection, and it is disposed once the reader finishes or fails.
         cn = New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
-        cn.Open()
+        Try
+            cn.Open()
 
 
-        ' Every matching row overwrites strADDomain in the loop below, so the last row read wins.
-        ' With this ordering, that is the row with the highest DefaultDomain value.
-        strSQL = "SELECT * FROM [ADDomains] WHERE (ADDomainNetBIOS = ?) ORDER BY DefaultDomain ASC"
-        cmd = New OleDbCommand(strSQL, cn)
-        cmd.Parameters.AddWithValue("@ADDomainNetBIOS", strADDomainNetBIOS)
+            ' Every matching row overwrites strADDomain in the loop below, so the last row read wins.
+            ' With this ordering, that is the row with the highest DefaultDomain value.
+            strSQL = "SELECT * FROM [ADDomains] WHERE (ADDomainNetBIOS = ?) ORDER BY DefaultDomain ASC"
+            cmd = New OleDbCommand(strSQL, cn)
+            cmd.Parameters.AddWithValue("@ADDomainNetBIOS", strADDomainNetBIOS)
 
-        objDomainDataReader = cmd.ExecuteReader()
-        If objDomainDataReader.HasRows Then
-            While objDomainDataReader.Read()
-                strADDomain = objDomainDataReader.Item("ADDomainLDAP")
-            End While
-        End If
-        objDomainDataReader.Dispose()
-        cmd.Dispose()
-        cn.Dispose()
+            objDomainDataReader = cmd.ExecuteReader()
+            If objDomainDataReader.HasRows Then
+                While objDomainDataReader.Read()
+                    strADDomain = objDomainDataReader.Item("ADDomainLDAP")
+                End While
+            End If
+        Finally
+            If objDomainDataReader IsNot Nothing Then objDomainDataReader.Dispose()
+            If cmd IsNot Nothing Then cmd.Dispose()
+            cn.Dispose()
+        End Try
 
 
         '// Bind to Active Directory to authenticate the user
@@ -148,6 +151,10 @@ Partial Public Class logins_loginadfrominvalidaccount
 
                 blnAuthenticated = False
                 strErrorMessage = "Login failed - please check user name or password"
+
+            Finally
+                If objSearcher IsNot Nothing Then objSearcher.Dispose()
+                objDE.Dispose()
 
             End Try
 
@@ -221,30 +228,33 @@ Partial Public Class logins_loginadfrominvalidaccount
         If strAuthenticateUsingOption = "4" Or strAuthenticateUsingOption = "7" Or strDeniedIPOption = "4" Or strDeniedIPOption = "7" Then
 
             Dim cn As OleDbConnection
-            Dim cmd As OleDbCommand
-            Dim objUserAuthDetails As OleDbDataReader
+            Dim cmd As OleDbCommand = Nothing
+            Dim objUserAuthDetails As OleDbDataReader = Nothing
             Dim strSQL As String
 
             strSQL = ""
 
             cn = New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
-            cn.Open()
+            Try
+                cn.Open()
 
-            '// Get the decrypted PadPin for the user - SHOULD BE IN ENCRYPTED FORMAT
-            strSQL = "SELECT ScramblePadPin FROM [UserAccounts] WHERE (UserID = ?)"
-            cmd = New OleDbCommand(strSQL, cn)
-            cmd.Parameters.AddWithValue("@UserID", HttpContext.Current.Session("UserID"))
-            objUserAuthDetails = cmd.ExecuteReader()
+                '// Get the decrypted PadPin for the user - SHOULD BE IN ENCRYPTED FORMAT
+                strSQL = "SELECT ScramblePadPin FROM [UserAccounts] WHERE (UserID = ?)"
+                cmd = New OleDbCommand(strSQL, cn)
+                cmd.Parameters.AddWithValue("@UserID", HttpContext.Current.Session("UserID"))
+                objUserAuthDetails = cmd.ExecuteReader()
 
-            If objUserAuthDetails.HasRows Then
-                While objUserAuthDetails.Read()
-                    HttpContext.Current.Session("ScramblePadPin") = Passwordstate.Password.ExtractPasswordValue("UserAccounts", "UserID", HttpContext.Current.Session("UserID"), "ScramblePadPin", Crypto.AES_Decrypt(Common.CheckNullByte(objUserAuthDetails.Item("ScramblePadPin"))))
-                End While
-            End If
+                If objUserAuthDetails.HasRows Then
+                    While objUserAuthDetails.Read()
+                        HttpContext.Current.Session("ScramblePadPin") = Passwordstate.Password.ExtractPasswordValue("UserAccounts", "UserID", HttpContext.Current.Session("UserID"), "ScramblePadPin", Crypto.AES_Decrypt(Common.CheckNullByte(objUserAuthDetails.Item("ScramblePadPin"))))
+                    End While
+                End If
 
-            objUserAuthDetails.Dispose()
-            cmd.Dispose()
-            cn.Dispose()
+            Finally
+                If objUserAuthDetails IsNot Nothing Then objUserAuthDetails.Dispose()
+                If cmd IsNot Nothing Then cmd.Dispose()
+                cn.Dispose()
+            End Try
 
         End If
 

@@ -14,6 +14,8 @@ Namespace System.DirectoryServices
     End Enum
 
     Public Class DirectoryEntry
+        Inherits ComponentModel.Component
+
         Friend ReadOnly Domain As String
         Private ReadOnly UserName As String
         Private ReadOnly Password As String
@@ -46,6 +48,8 @@ Namespace System.DirectoryServices
     End Class
 
     Public Class DirectorySearcher
+        Inherits ComponentModel.Component
+
         Private ReadOnly SearchRoot As DirectoryEntry
 
         Public Property Filter As String
