@@ -43,7 +43,7 @@ Public Class logins_loginadfrominvalidaccount_aspx
     End Property
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Function __BuildControl__control2() As HtmlControls.HtmlLink
+    Private Function __BuildControlIconLink() As HtmlControls.HtmlLink
         Dim ctrl As HtmlControls.HtmlLink = New HtmlControls.HtmlLink()
         CType(ctrl, IAttributeAccessor).SetAttribute("rel", "shortcut icon")
         CType(ctrl, IAttributeAccessor).SetAttribute("type", "image/x-icon")
@@ -52,7 +52,7 @@ Public Class logins_loginadfrominvalidaccount_aspx
     End Function
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Function __BuildControl__control3() As HtmlControls.HtmlLink
+    Private Function __BuildControlStyleLink() As HtmlControls.HtmlLink
         Dim ctrl As HtmlControls.HtmlLink = New HtmlControls.HtmlLink()
         ctrl.Href = "~/App_Themes/stylesheet-8000.css"
         CType(ctrl, IAttributeAccessor).SetAttribute("rel", "stylesheet")
@@ -61,7 +61,7 @@ Public Class logins_loginadfrominvalidaccount_aspx
     End Function
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Function __BuildControl__control4() As HtmlControls.HtmlTitle
+    Private Function __BuildControlTitle() As HtmlControls.HtmlTitle
         Dim ctrl As HtmlControls.HtmlTitle = New HtmlControls.HtmlTitle()
         Return ctrl
     End Function
@@ -92,7 +92,7 @@ Public Class logins_loginadfrominvalidaccount_aspx
         Dim ctrl As HtmlControls.HtmlHead = New HtmlControls.HtmlHead("head")
         Me.Head1 = ctrl
         ctrl.ID = "Head1"
-        Dim iconLink As HtmlControls.HtmlLink = Me.__BuildControl__control2()
+        Dim iconLink As HtmlControls.HtmlLink = Me.__BuildControlIconLink()
         Dim styleLink As HtmlControls.HtmlLink
         Dim title As HtmlControls.HtmlTitle
         Dim headLiteral As WebControls.Literal
@@ -101,10 +101,10 @@ Public Class logins_loginadfrominvalidaccount_aspx
         ' file.
         Dim parser As IParserAccessor = CType(ctrl, IParserAccessor)
         parser.AddParsedSubObject(iconLink)
-        styleLink = Me.__BuildControl__control3()
+        styleLink = Me.__BuildControlStyleLink()
         parser.AddParsedSubObject(styleLink)
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "<script type=""text/javascript"" src=""/App_JScript/jquery-1.9.1.min.js""></script>" & vbCrLf & "<script type=""text/javascript"" src=""/App_JScript/cs_library-8136.min.js""></script>" & vbCrLf & "    "))
-        title = Me.__BuildControl__control4()
+        title = Me.__BuildControlTitle()
         parser.AddParsedSubObject(title)
         headLiteral = Me.__BuildControllitHead()
         parser.AddParsedSubObject(headLiteral)
@@ -125,58 +125,58 @@ Public Class logins_loginadfrominvalidaccount_aspx
     End Function
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Function __BuildControl__control8() As Telerik.Web.UI.AjaxUpdatedControl
+    Private Function __BuildControlLogonButtonStatusLabelUpdate() As Telerik.Web.UI.AjaxUpdatedControl
         Dim ctrl As Telerik.Web.UI.AjaxUpdatedControl = New Telerik.Web.UI.AjaxUpdatedControl()
         ctrl.ControlID = "StatusLabel"
         Return ctrl
     End Function
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Sub __BuildControl__control7(ByVal updatedControls As Telerik.Web.UI.AjaxUpdatedControlsCollection)
+    Private Sub __BuildControlLogonButtonUpdatedControls(ByVal updatedControls As Telerik.Web.UI.AjaxUpdatedControlsCollection)
         ' Each AjaxSetting gets its own AjaxUpdatedControl instance, even though both target
         ' StatusLabel.
-        Dim updated As Telerik.Web.UI.AjaxUpdatedControl = Me.__BuildControl__control8()
+        Dim updated As Telerik.Web.UI.AjaxUpdatedControl = Me.__BuildControlLogonButtonStatusLabelUpdate()
         updatedControls.Add(updated)
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Function __BuildControl__control6() As Telerik.Web.UI.AjaxSetting
+    Private Function __BuildControlLogonButtonAjaxSetting() As Telerik.Web.UI.AjaxSetting
         Dim ctrl As Telerik.Web.UI.AjaxSetting = New Telerik.Web.UI.AjaxSetting()
         ' These IDs are plain strings that must match the control IDs set below. If they don't,
         ' the postback is no longer limited to refreshing StatusLabel.
         ctrl.AjaxControlID = "LogonButton"
-        Me.__BuildControl__control7(ctrl.UpdatedControls)
+        Me.__BuildControlLogonButtonUpdatedControls(ctrl.UpdatedControls)
         Return ctrl
     End Function
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Function __BuildControl__control11() As Telerik.Web.UI.AjaxUpdatedControl
+    Private Function __BuildControlLogonButton2StatusLabelUpdate() As Telerik.Web.UI.AjaxUpdatedControl
         Dim ctrl As Telerik.Web.UI.AjaxUpdatedControl = New Telerik.Web.UI.AjaxUpdatedControl()
         ctrl.ControlID = "StatusLabel"
         Return ctrl
     End Function
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Sub __BuildControl__control10(ByVal updatedControls As Telerik.Web.UI.AjaxUpdatedControlsCollection)
-        Dim updated As Telerik.Web.UI.AjaxUpdatedControl = Me.__BuildControl__control11()
+    Private Sub __BuildControlLogonButton2UpdatedControls(ByVal updatedControls As Telerik.Web.UI.AjaxUpdatedControlsCollection)
+        Dim updated As Telerik.Web.UI.AjaxUpdatedControl = Me.__BuildControlLogonButton2StatusLabelUpdate()
         updatedControls.Add(updated)
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Function __BuildControl__control9() As Telerik.Web.UI.AjaxSetting
+    Private Function __BuildControlLogonButton2AjaxSetting() As Telerik.Web.UI.AjaxSetting
         Dim ctrl As Telerik.Web.UI.AjaxSetting = New Telerik.Web.UI.AjaxSetting()
         ctrl.AjaxControlID = "LogonButton2"
-        Me.__BuildControl__control10(ctrl.UpdatedControls)
+        Me.__BuildControlLogonButton2UpdatedControls(ctrl.UpdatedControls)
         Return ctrl
     End Function
 
     <System.Diagnostics.DebuggerNonUserCode()>
-    Private Sub __BuildControl__control5(ByVal settings As Telerik.Web.UI.AjaxSettingsCollection)
+    Private Sub __BuildControlAjaxSettings(ByVal settings As Telerik.Web.UI.AjaxSettingsCollection)
         ' Both logon links trigger partial updates, and StatusLabel is the only control they
         ' refresh.
-        Dim logonSetting As Telerik.Web.UI.AjaxSetting = Me.__BuildControl__control6()
+        Dim logonSetting As Telerik.Web.UI.AjaxSetting = Me.__BuildControlLogonButtonAjaxSetting()
         settings.Add(logonSetting)
-        Dim logonSetting2 As Telerik.Web.UI.AjaxSetting = Me.__BuildControl__control9()
+        Dim logonSetting2 As Telerik.Web.UI.AjaxSetting = Me.__BuildControlLogonButton2AjaxSetting()
         settings.Add(logonSetting2)
     End Sub
 
@@ -189,7 +189,7 @@ Public Class logins_loginadfrominvalidaccount_aspx
         ctrl.ApplyStyleSheetSkin(Me)
         ctrl.ID = "RadAjaxManager1"
         CType(ctrl, IAttributeAccessor).SetAttribute("AsyncPostBackTimeout", "3600")
-        Me.__BuildControl__control5(ctrl.AjaxSettings)
+        Me.__BuildControlAjaxSettings(ctrl.AjaxSettings)
         Return ctrl
     End Function
 
