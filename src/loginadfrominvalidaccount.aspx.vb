@@ -12,7 +12,7 @@ Partial Public Class logins_loginadfrominvalidaccount
 
         If Not Page.IsPostBack Then
             ' Session.Timeout is in minutes, so 1440 keeps the session for 24 hours.
-            Session.Timeout = "1440"
+            Session.Timeout = 1440
             litHead.Text = Environment.NewLine & Common.ReturnCSSStyling()
             Call SystemSetting.CheckMaintenanceModeStatus(False)
 
@@ -45,8 +45,7 @@ Partial Public Class logins_loginadfrominvalidaccount
     ''' and that second postback performs the check.
     ''' </summary>
     Protected Sub LogonButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LogonButton.Click
-        Dim js As String = "clickLogonButton2();"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", js.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "ClickLogonButton2", "clickLogonButton2();", True)
     End Sub
 
     Protected Sub LogonButton2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LogonButton2.Click
@@ -56,9 +55,8 @@ Partial Public Class logins_loginadfrominvalidaccount
 
     Sub AuthenticateAD()
 
-        Dim strADDomain As String = "", strADDomainNetBIOS As String = "", strADPath As String = ""
+        Dim strADDomain As String = "", strADDomainNetBIOS As String = ""
         Dim strLDAPPath As String = ""
-        Dim strADUsername As String = "", strADInternalServers As String = ""
         Dim objDE As DirectoryEntry, objNativeObject As Object, objSearcher As DirectorySearcher = Nothing, objSearchResult As SearchResult
         Dim strName As String
         Dim strNameNoDomain As String
@@ -66,13 +64,11 @@ Partial Public Class logins_loginadfrominvalidaccount
         Dim strErrorMessage As String = ""
 
         strLDAPPath = ""
-        strADPath = ""
         blnAuthenticated = False
 
 
         '// extract the text before the backslash in the username, as it's used to query the Domains table -will be array value of 0
         strADDomainNetBIOS = ""
-        strADUsername = ""
         ' Lowercasing here means the domain lookup, the bind and the session UserID all use the
         ' same lowercased text.
         strName = LCase(UserID.Text)
@@ -85,7 +81,6 @@ Partial Public Class logins_loginadfrominvalidaccount
         End If
 
         strADDomain = ""
-        strADInternalServers = ""
 
         Dim cn As OleDbConnection
         Dim cmd As OleDbCommand = Nothing
